@@ -321,12 +321,12 @@ Public Class ScoutDriverInstaller
   End Function
 
   Private Function PreInstallDriverXP(ByVal infFile As String) As Integer
-    ' Copia il driver nella directory c:\keratron\drivers
+    ' Copia il driver nella directory c:\keratron\drivers\WindowsXP
     If Not IO.Directory.Exists("c:\keratron\drivers") Then
       IO.Directory.CreateDirectory("c:\keratron\drivers")
     End If
 
-    My.Computer.FileSystem.CopyDirectory(Application.StartupPath + "\WindowsXP", "c:\keratron\drivers", True)
+    My.Computer.FileSystem.CopyDirectory(Application.StartupPath + "\WindowsXP", "c:\keratron\drivers\WindowsXP", True)
 
     ' Chiama SetupCopyOEMInf
     If SetupCopyOEMInf("C:\Keratron\Drivers\WindowsXP\" + infFile, "C:\Keratron\Drivers\WindowsXP", 1, 4, Nothing, 0, 0, Nothing) = 1 Then
@@ -411,8 +411,8 @@ Public Class ScoutDriverInstaller
               mDisabilitaFirma = True
               Exit Select
             Case 3
-              lblOS.Text = "Windows 10" + appendMsg
-              mOS = EnumOS.Win_10
+              lblOS.Text = "Windows 8.1" + appendMsg
+              mOS = EnumOS.Win_8
               mDisabilitaFirma = True
               Exit Select
             Case Else
@@ -476,31 +476,37 @@ Public Class ScoutDriverInstaller
 
     ' Determina se è presente un USB1
     mIsUSB1 = False
-    Select Case mCurrentDevice
-      Case EnumDevice.Bridge
-        If (txtSNBridge.Text <> "") Then
-          serialNumber = New ClassSerialNumber(txtSNBridge.Text)
-          usb1SN = New ClassSerialNumber("471AV")
-          ' For example, Bridge "470AV" is below "471AV" (same text, 470 < 471) and so gets USB1.
-          ' "471AV" itself is not below and gets USB2.
-          mIsUSB1 = serialNumber < usb1SN
-        End If
+    Try
+      Select Case mCurrentDevice
+        Case EnumDevice.Bridge
+          If (txtSNBridge.Text <> "") Then
+            serialNumber = New ClassSerialNumber(txtSNBridge.Text)
+            usb1SN = New ClassSerialNumber("471AV")
+            ' For example, Bridge "470AV" is below "471AV" (same text, 470 < 471) and so gets USB1.
+            ' "471AV" itself is not below and gets USB2.
+            mIsUSB1 = serialNumber < usb1SN
+          End If
 
-      Case EnumDevice.DockingBase
-        If (txtSNDockingBase.Text <> "") Then
-          serialNumber = New ClassSerialNumber(txtSNDockingBase.Text)
-          usb1SN = New ClassSerialNumber("221AV")
-          mIsUSB1 = serialNumber < usb1SN
-        End If
+        Case EnumDevice.DockingBase
+          If (txtSNDockingBase.Text <> "") Then
+            serialNumber = New ClassSerialNumber(txtSNDockingBase.Text)
+            usb1SN = New ClassSerialNumber("221AV")
+            mIsUSB1 = serialNumber < usb1SN
+          End If
 
-      Case EnumDevice.Epp2Usb
-        If (txtSNEpp2Usb.Text <> "") Then
-          serialNumber = New ClassSerialNumber(txtSNEpp2Usb.Text)
-          usb1SN = New ClassSerialNumber("1071")
-          mIsUSB1 = serialNumber < usb1SN
-        End If
+        Case EnumDevice.Epp2Usb
+          If (txtSNEpp2Usb.Text <> "") Then
+            serialNumber = New ClassSerialNumber(txtSNEpp2Usb.Text)
+            usb1SN = New ClassSerialNumber("1071")
+            mIsUSB1 = serialNumber < usb1SN
+          End If
 
-    End Select
+      End Select
+    Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is OverflowException
+      ' A serial that starts with a letter, or whose digits are beyond Integer range, can't be read.
+      System.Windows.Forms.MessageBox.Show("Invalid serial number.", "Warning", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+      Exit Sub
+    End Try
 
     Select Case mIsUSB1
       Case False
@@ -600,6 +606,8 @@ Public Class ScoutDriverInstaller
       err = Me.UninstallDriver(driverPath)
     Else
       System.Windows.Forms.MessageBox.Show("Can't find driver package.", "Warning", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+      btnRemove.Enabled = False
+      Exit Sub
     End If
 
     ' Gestisce il risultato della chiamata ad UninstallDriver

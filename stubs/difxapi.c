@@ -1,11 +1,14 @@
 /* Stand-in for Windows' DIFxAPI.dll and SETUPAPI.DLL, which can't be had off Windows. Built as
    libDIFxAPI.so and libSETUPAPI.DLL.so beside the program. It keeps a driver store in the folder named
    by SCOUT_DRIVER_STORE (default /tmp/DriverStore): each package there is its INF copied as
-   oemN.inf, and a package is known by its INF's content. Paths may use '\' for '/'. */
+   oemN.inf, and a package is known by its INF's content. Paths are read as Windows reads them:
+   '\' as '/', and a name that differs only in case stands for the one that is there. */
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
+#include <strings.h>
 #include <sys/stat.h>
+#include <dirent.h>
 
 #define ERROR_SUCCESS 0
 #define ERROR_FILE_NOT_FOUND 2
@@ -20,14 +23,39 @@ static const char *store(void)
   return (dir && *dir) ? dir : "/tmp/DriverStore";
 }
 
-/* Copies a path, '\' read as '/'. */
+/* Copies a path, '\' read as '/', each part that isn't there taken as the entry of its folder that
+   differs only in case. */
 static void unix_path(const char *path, char *name)
 {
   size_t i;
+  char *part, *end;
+  struct stat st;
+  DIR *dir;
+  struct dirent *e;
 
   for (i = 0; path[i] && i < 4095; i++)
     name[i] = (path[i] == '\\') ? '/' : path[i];
   name[i] = '\0';
+  for (part = name; part; part = end ? end + 1 : NULL) {
+    if ((end = strchr(part, '/')))
+      *end = '\0';
+    if (*part && stat(name, &st) != 0) {
+      if (part > name)
+        part[-1] = '\0';
+      dir = opendir(part == name ? "." : (*name ? name : "/"));
+      while (dir && (e = readdir(dir)))
+        if (strcasecmp(e->d_name, part) == 0) {
+          memcpy(part, e->d_name, strlen(part));
+          break;
+        }
+      if (dir)
+        closedir(dir);
+      if (part > name)
+        part[-1] = '/';
+    }
+    if (end)
+      *end = '/';
+  }
 }
 
 /* Reads a whole file; NULL when it can't be read. */

@@ -72,8 +72,11 @@ Public Class InstallerTests
         Next
       End Sub
     timer.Start()
-    CType(Find(button), Button).PerformClick()
-    timer.Dispose()
+    Try
+      CType(Find(button), Button).PerformClick()
+    Finally
+      timer.Dispose()
+    End Try
     Return text
   End Function
 
@@ -87,6 +90,10 @@ Public Class InstallerTests
       Next
     End If
     Return found
+  End Function
+
+  <Runtime.InteropServices.DllImport("libc")>
+  Private Shared Function rmdir(ByVal path As String) As Integer
   End Function
 
   Private Shared Function Resource(ByVal name As String) As Byte()
@@ -188,6 +195,39 @@ Public Class InstallerTests
       Assert.False(Find("btnRemove").Enabled)
     Finally
       File.Move(inf + ".moved", inf)
+    End Try
+  End Sub
+
+  <Theory>
+  <InlineData("A1")>
+  <InlineData("99999999999")>
+  Public Sub AnInvalidSerialIsReportedAndInstallsNothing(ByVal serial As String)
+    Open()
+    TypeSerial("txtSNBridge", serial)
+
+    Assert.Equal("Invalid serial number.", Answer("btnInstall"))
+    Assert.Empty(StorePackages())
+  End Sub
+
+  <Fact>
+  Public Sub InstallOnWindowsXpCopiesTheDriversAndPreinstallsThem()
+    Dim cwd As String = Environment.CurrentDirectory
+    ' Off Windows, c:\keratron\drivers lies under the current folder, here the test's own store.
+    Directory.CreateDirectory(mStore)
+    Environment.CurrentDirectory = mStore
+    Try
+      Open()
+      Dim os As FieldInfo = GetType(InstallerForm).GetField("mOS", BindingFlags.NonPublic Or BindingFlags.Instance)
+      os.SetValue(mForm, [Enum].Parse(os.FieldType, "Win_XP"))
+      ClickOn("pctPiccolo")
+
+      Assert.Equal("Driver installed OK.", Answer("btnInstall"))
+      Assert.Equal({"WindowsXP\optusb_XP.inf"}, StorePackages())
+      Assert.False(Find("btnRemove").Enabled)
+    Finally
+      Environment.CurrentDirectory = cwd
+      ' Mono makes "c:\keratron\drivers" one folder of that name, which its own Delete can't find.
+      rmdir(Path.Combine(mStore, "c:\keratron\drivers"))
     End Try
   End Sub
 
