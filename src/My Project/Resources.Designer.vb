@@ -19,8 +19,6 @@ Namespace My.Resources
 
     Private resourceMan As Global.System.Resources.ResourceManager
 
-    Private resourceCulture As Global.System.Globalization.CultureInfo
-
     '''<summary>
     '''  Returns the cached ResourceManager instance used by this class.
     '''</summary>
@@ -34,53 +32,39 @@ Namespace My.Resources
       End Get
     End Property
 
-    '''<summary>
-    '''  Overrides the current thread's CurrentUICulture property for all
-    '''  resource lookups using this strongly typed resource class.
-    '''</summary>
-    <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
-    Friend Property Culture() As Global.System.Globalization.CultureInfo
-      Get
-        Return resourceCulture
-      End Get
-      Set(ByVal value As Global.System.Globalization.CultureInfo)
-        resourceCulture = value
-      End Set
-    End Property
-
     Friend ReadOnly Property Bridge() As System.Drawing.Bitmap
       Get
-        Return CType(ResourceManager.GetObject("Bridge", resourceCulture), System.Drawing.Bitmap)
+        Return CType(ResourceManager.GetObject("Bridge"), System.Drawing.Bitmap)
       End Get
     End Property
 
     Friend ReadOnly Property DockingBase() As System.Drawing.Bitmap
       Get
-        Return CType(ResourceManager.GetObject("DockingBase", resourceCulture), System.Drawing.Bitmap)
+        Return CType(ResourceManager.GetObject("DockingBase"), System.Drawing.Bitmap)
       End Get
     End Property
 
     Friend ReadOnly Property EPP2USB() As System.Drawing.Bitmap
       Get
-        Return CType(ResourceManager.GetObject("EPP2USB", resourceCulture), System.Drawing.Bitmap)
+        Return CType(ResourceManager.GetObject("EPP2USB"), System.Drawing.Bitmap)
       End Get
     End Property
 
     Friend ReadOnly Property Piccolo() As System.Drawing.Bitmap
       Get
-        Return CType(ResourceManager.GetObject("Piccolo", resourceCulture), System.Drawing.Bitmap)
+        Return CType(ResourceManager.GetObject("Piccolo"), System.Drawing.Bitmap)
       End Get
     End Property
 
     Friend ReadOnly Property kerusbcypALL() As Byte()
       Get
-        Return CType(ResourceManager.GetObject("kerusbcypALL", resourceCulture), Byte())
+        Return CType(ResourceManager.GetObject("kerusbcypALL"), Byte())
       End Get
     End Property
 
     Friend ReadOnly Property kerusbcyp64() As Byte()
       Get
-        Return CType(ResourceManager.GetObject("kerusbcyp64", resourceCulture), Byte())
+        Return CType(ResourceManager.GetObject("kerusbcyp64"), Byte())
       End Get
     End Property
   End Module
