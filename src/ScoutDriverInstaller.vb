@@ -679,7 +679,7 @@ Public Class ScoutDriverInstaller
     Me.btnInstall.Enabled = True
   End Sub
 
-  Private Sub txtSerialNumber_KeyDown(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles txtSNBridge.KeyPress, txtSNDockingBase.KeyPress, txtSNEpp2Usb.KeyPress
+  Private Sub txtSerialNumber_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles txtSNBridge.KeyPress, txtSNDockingBase.KeyPress, txtSNEpp2Usb.KeyPress
     Dim k As Integer
 
     ' Gestisce l'input to upper case
