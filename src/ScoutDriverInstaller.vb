@@ -329,8 +329,8 @@ Public Class ScoutDriverInstaller
     My.Computer.FileSystem.CopyDirectory(Application.StartupPath + "\WindowsXP", "c:\keratron\drivers\WindowsXP", True)
 
     ' Chiama SetupCopyOEMInf
-    If SetupCopyOEMInf("C:\Keratron\Drivers\WindowsXP\" + infFile, "C:\Keratron\Drivers\WindowsXP", 1, 4, Nothing, 0, 0, Nothing) = 1 Then
-      Return 0
+    If SetupCopyOEMInf("C:\Keratron\Drivers\WindowsXP\" + infFile, "C:\Keratron\Drivers\WindowsXP", EnumOEMSourceMediaType.SPOST_PATH, EnumCopyStyle.SP_COPY_NEWER_OR_SAME, Nothing, 0, 0, Nothing) = 1 Then
+      Return ERROR_SUCCESS
     Else
       Return 1
     End If
