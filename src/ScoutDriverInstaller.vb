@@ -341,7 +341,6 @@ Public Class ScoutDriverInstaller
     Dim pNumChars As Integer = 256
     Dim DestInfPath As String = String.Empty
     Dim err As Integer
-    Dim ErrorString As String = String.Empty
 
     ' Buffer of 255 spaces with pNumChars declared as 256. VBByRefStr lets the API write into it
     ' and copies the result back.
@@ -466,9 +465,6 @@ Public Class ScoutDriverInstaller
 
   Private Sub btnInstall_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnInstall.Click
     Dim err As Integer = 0
-    Dim InstallOK As Boolean = True
-    Dim currentSN As String = String.Empty
-    Dim oldSN As String = String.Empty
     Dim fileName As String = String.Empty
     Dim fs As System.IO.FileStream = Nothing
     Dim serialNumber As ClassSerialNumber = Nothing
